@@ -26,10 +26,10 @@ Namespace My
     Friend Module MySettingsProperty
         
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
-        Friend ReadOnly Property Settings() As Global.Settings
+        Friend ReadOnly Property Settings() As Global.org.Settings
             Get
                 ' My.Settings and Settings.Default are the same object.
-                Return Global.Settings.Default
+                Return Global.org.Settings.Default
             End Get
         End Property
     End Module

@@ -1,7 +1,7 @@
 Imports System.Diagnostics
 Imports System.Configuration
 Imports System.Threading
-Imports org.bralano.util
+Imports org.talrora.util
 
 Namespace bralano.sviewer
 ''' <summary>
@@ -42,7 +42,7 @@ Public Class FormViewer
     Private Sub FormViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' This runs in Load, so localized strings looked up after this point use the "lang"
         ' culture. The menu texts set in InitializeComponent are literals and stay as they are.
-        org.bralano.util.XUtil.setCurrentUICulture(ConfigurationManager.AppSettings("lang"))
+        org.talrora.util.XUtil.setCurrentUICulture(ConfigurationManager.AppSettings("lang"))
         Debug.WriteLine("formviewer.FormViewer_Load: UI CULTURE: " & System.Threading.Thread.CurrentThread.CurrentUICulture.Name)
         Me.Icon = My.Resources.talroraIcon
     End Sub
@@ -60,7 +60,7 @@ Public Class FormViewer
                     Dim template As STemplate = Nothing
                     Try
                         template = New STemplate(tname, Me)
-                    Catch xe As org.bralano.excep.XException
+                    Catch xe As org.talrora.excep.XException
                         XSysLog.writeLn(TraceLevel.Error, Nothing, xe)
                         MessageBox.Show(SViewerResx.getString("load-failure") & tname & ControlChars.Cr & xe.Message)
                         ' A load failure ends the whole command, so any files selected after this
@@ -68,7 +68,7 @@ Public Class FormViewer
                         Exit Sub
                     Catch ex As Exception
                         XSysLog.writeLn(TraceLevel.Error, Nothing, ex)
-                        MessageBox.Show(org.bralano.util.XResx.getString("ext-error") & ControlChars.Cr & ex.Message)
+                        MessageBox.Show(org.talrora.util.XResx.getString("ext-error") & ControlChars.Cr & ex.Message)
                         Exit Sub
                     End Try
                     ' The template is registered in the menu and the table before it is shown. A
@@ -77,9 +77,9 @@ Public Class FormViewer
                     AddHandler template.Closed, AddressOf template_Closed
                     templateTbl(tname) = template
                     'posso aver bisogno della localizzazione delle risorse
-                    Dim tres As org.bralano.ui.XResource() = template.uiTemplate.resources
+                    Dim tres As org.talrora.ui.XResource() = template.uiTemplate.resources
                     If Not tres Is Nothing Then
-                        For Each telem As org.bralano.ui.XResource In tres
+                        For Each telem As org.talrora.ui.XResource In tres
                             ' Only a non-empty local path that does not start with "/" needs a
                             ' resource folder. Exit For below means one folder is asked for and
                             ' serves every resource of the template.
@@ -113,7 +113,7 @@ Public Class FormViewer
                     ' the next one.
                     Try
                         template.show()
-                    Catch xe As org.bralano.excep.XException
+                    Catch xe As org.talrora.excep.XException
                         TemplatesMenu.MenuItems.Remove(template.menuitem)
                         templateTbl.Remove(tname)
                         XSysLog.writeLn(TraceLevel.Error, Nothing, xe)
@@ -122,7 +122,7 @@ Public Class FormViewer
                         TemplatesMenu.MenuItems.Remove(template.menuitem)
                         templateTbl.Remove(tname)
                         XSysLog.writeLn(TraceLevel.Error, Nothing, ex)
-                        MessageBox.Show(org.bralano.util.XResx.getString("ext-error") & ControlChars.Cr & ex.Message)
+                        MessageBox.Show(org.talrora.util.XResx.getString("ext-error") & ControlChars.Cr & ex.Message)
                     End Try
                 Else : MessageBox.Show(SViewerResx.getString("template-already-open") & tname)
                 End If

@@ -1,6 +1,6 @@
-Imports org.bralano.ui.template
-Imports org.bralano.ui.sul
-Imports org.bralano.ui.sul.view
+Imports org.talrora.ui.template
+Imports org.talrora.ui.sul
+Imports org.talrora.ui.sul.view
 Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
@@ -93,7 +93,9 @@ Public Class STemplate
                 Me.templateForm = New Form()
                 Me.templateForm.Text = Me.filename
                 Me.templateForm.AutoScroll = True
-                Me.templateForm.MdiParent = Me.appForm
+                ' A menu bar's form is never made an MDI child, since one made top-level again below
+                ' keeps the MDI window handlers.
+                If Not TypeOf co.view Is MainMenu Then Me.templateForm.MdiParent = Me.appForm
                 AddHandler Me.templateForm.Closing, AddressOf Me.templateForm_Closing
 
                 If TypeOf co.view Is Control Then
@@ -166,9 +168,13 @@ Public Class STemplate
     End Sub
 
     Private Sub templateForm_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
-        'don't actually close but instead simply fire our closing event
+        'don't actually close but instead simply fire our closing event, once the closing is over;
+        'when the application exits, the main window is gone and this one goes with it
+        If Not Me.appForm.IsHandleCreated Then
+            Return
+        End If
         e.Cancel = True
-        Me.close()
+        Me.appForm.BeginInvoke(New MethodInvoker(AddressOf Me.close))
     End Sub
 
 #Region "event handlers - template menu"

@@ -1,4 +1,4 @@
-Imports org.bralano.util
+Imports org.talrora.util
 
 Namespace bralano.sviewer
 ''' <summary>
@@ -16,7 +16,7 @@ Public Class SViewerResx
             Return resMgr.GetString(name)
         Catch e As Exception
             XSysLog.writeLn(Diagnostics.TraceLevel.Error, "Failed to retrieve resource: " & name)
-            Throw New Excep.XConfigErrorException("Failed to retrieve resource.", e)
+            Throw New talrora.excep.XConfigErrorException("Failed to retrieve resource.", e)
         End Try
     End Function
 

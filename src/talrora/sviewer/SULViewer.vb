@@ -18,8 +18,8 @@ Namespace talrora.sviewer
 
         <STAThread()> _
         Public Shared Sub Main()
-            ' The default form instance from My.Forms is the application's main window.
-            Application.Run(My.Forms.FormViewer)
+            ' The default form instance is the application's main window.
+            Application.Run(FormViewer)
         End Sub
 
         Private Sub miFileExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miFileExit.Click
@@ -237,7 +237,9 @@ Namespace talrora.sviewer
                 pform.Text = Me.filename
                 pform.AutoScroll = True
 
-                pform.MdiParent = Me.appForm
+                ' A menu bar's form is never made an MDI child, since one made top-level again below
+                ' keeps the MDI window handlers.
+                If Not TypeOf CType(comp, XComponent).view Is MainMenu Then pform.MdiParent = Me.appForm
                 AddHandler pform.Closing, AddressOf Me.parForm_Closing
 
                 If TypeOf CType(comp, XComponent).view Is Control Then
@@ -322,10 +324,15 @@ Namespace talrora.sviewer
 
         Private Sub parForm_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
             ' The closing is cancelled so that every close goes through close(), which disposes
-            ' the forms and raises Closed.
+            ' the forms and raises Closed. It runs once the closing is over, since the window is
+            ' still in use until then. Once the main window is gone, the application is exiting
+            ' and this window goes with it.
+            If Not Me.appForm.IsHandleCreated Then
+                Return
+            End If
             e.Cancel = True
 
-            Me.close()
+            Me.appForm.BeginInvoke(New MethodInvoker(AddressOf Me.close))
         End Sub
 
         Private Sub addSelector_Click(ByVal sender As Object, ByVal e As EventArgs)
