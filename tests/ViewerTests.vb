@@ -133,6 +133,9 @@ Public Class ViewerTests
         t.menuitem.MenuItems(4).PerformClick()
         Assert.True(closed)
         Assert.True(f.IsDisposed)
+        Dim resourceOnly As New STemplate(template("<resource id=""a"" localPath=""a.png"" />"), viewer())
+        resourceOnly.show()
+        resourceOnly.menuitem.MenuItems(4).PerformClick()
     End Sub
 
     <Theory>
@@ -184,5 +187,8 @@ Public Class OlderViewerTests
         Application.DoEvents()
         Assert.True(closed)
         Assert.True(child.IsDisposed)
+        Dim resourceOnly As New org.bralano.sviewer.STemplate(template("<resource id=""a"" localPath=""a.png"" />"), v)
+        resourceOnly.show()
+        resourceOnly.close()
     End Sub
 End Class

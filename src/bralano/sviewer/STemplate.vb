@@ -96,7 +96,7 @@ Public Class STemplate
                 ' A menu bar's form is never made an MDI child, since one made top-level again below
                 ' keeps the MDI window handlers.
                 If Not TypeOf co.view Is MainMenu Then Me.templateForm.MdiParent = Me.appForm
-                AddHandler Me.templateForm.Closing, AddressOf Me.templateForm_Closing
+                AddHandler Me.templateForm.FormClosing, AddressOf Me.templateForm_Closing
 
                 If TypeOf co.view Is Control Then
                     c = CType(co.view, Control)
@@ -149,7 +149,7 @@ Public Class STemplate
     ''' Closed is raised only after the views are finalized and any host form is disposed.
     ''' </summary>
     Public Sub close()
-        Me.mUITemplate.component.finalizeView()
+        If Me.mUITemplate.component IsNot Nothing Then Me.mUITemplate.component.finalizeView()
 
         If Me.templateForm IsNot Nothing Then
             Me.templateForm.Dispose()
@@ -167,10 +167,10 @@ Public Class STemplate
         End If
     End Sub
 
-    Private Sub templateForm_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub templateForm_Closing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
         'don't actually close but instead simply fire our closing event, once the closing is over;
-        'when the application exits, the main window is gone and this one goes with it
-        If Not Me.appForm.IsHandleCreated Then
+        'when the main window closes or the application exits, this one goes with it
+        If e.CloseReason <> CloseReason.UserClosing Then
             Return
         End If
         e.Cancel = True

@@ -156,7 +156,7 @@ Namespace talrora.sviewer
         Private filename As String = Nothing
         Private filenameMI As MenuItem = Nothing
         Private appForm As Form = Nothing
-        Private forms As Form() = Nothing
+        Private forms As Form() = New Form() {}
 
         Public Sub New(ByVal fname As String, ByVal appForm As Form)
             Me.filename = fname
@@ -193,7 +193,7 @@ Namespace talrora.sviewer
         End Property
 
         Public Sub show()
-            ' A template without a component shows nothing and leaves forms unset.
+            ' A template without a component shows nothing and leaves forms empty.
             Dim comp As SComponent = CType(Me.mUITemplate.component, SComponent)
             If comp Is Nothing Then
                 Exit Sub
@@ -240,7 +240,7 @@ Namespace talrora.sviewer
                 ' A menu bar's form is never made an MDI child, since one made top-level again below
                 ' keeps the MDI window handlers.
                 If Not TypeOf CType(comp, XComponent).view Is MainMenu Then pform.MdiParent = Me.appForm
-                AddHandler pform.Closing, AddressOf Me.parForm_Closing
+                AddHandler pform.FormClosing, AddressOf Me.parForm_Closing
 
                 If TypeOf CType(comp, XComponent).view Is Control Then
                     comp.setPositionCore(New SPositionAttr())
@@ -304,8 +304,8 @@ Namespace talrora.sviewer
 
         Public Sub close()
             Dim f As Form
-            ' forms is only set by show(). If show() never ran or returned early, it is Nothing
-            ' and this loop throws.
+            ' forms is only filled by show(). If show() never ran or returned early, it is empty
+            ' and nothing is disposed.
             For Each f In Me.forms
                 f.Dispose()
             Next
@@ -322,12 +322,12 @@ Namespace talrora.sviewer
             End If
         End Sub
 
-        Private Sub parForm_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
-            ' The closing is cancelled so that every close goes through close(), which disposes
-            ' the forms and raises Closed. It runs once the closing is over, since the window is
-            ' still in use until then. Once the main window is gone, the application is exiting
-            ' and this window goes with it.
-            If Not Me.appForm.IsHandleCreated Then
+        Private Sub parForm_Closing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
+            ' A close of this window itself is cancelled so that it goes through close(), which
+            ' disposes the forms and raises Closed. It runs once the closing is over, since the
+            ' window is still in use until then. When the main window closes or the application
+            ' exits, this window goes with it.
+            If e.CloseReason <> CloseReason.UserClosing Then
                 Return
             End If
             e.Cancel = True
