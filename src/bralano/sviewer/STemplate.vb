@@ -159,7 +159,7 @@ Public Class STemplate
     End Sub
 
     Private Sub wForm_WMClose_FRWK(ByVal sender As VForm)
-        Dim s As SShell = CType(sender.shell, SShell)
+        Dim s As SShell = sender.shell
 
         ' Only the window of this template's own root shell closes the template.
         If s Is Me.mUITemplate.component Then

@@ -200,16 +200,16 @@ Namespace talrora.sviewer
             End If
 
             comp.initializeView()
-            CType(comp, XComponent).processIDRefs()
+            comp.processIDRefs()
 
             Dim frame As SShell
             If TypeOf comp Is SUL Then
                 ' With zero children this makes an empty array. Each child must be an SShell or
                 ' the cast below throws.
-                ReDim Me.forms(CType(comp, XComponent).children.Count - 1)
+                ReDim Me.forms(comp.children.Count - 1)
 
-                For i As Integer = 0 To CType(comp, XComponent).children.Count - 1
-                    frame = CType(CType(comp, XComponent).children(i), SShell)
+                For i As Integer = 0 To comp.children.Count - 1
+                    frame = CType(comp.children(i), SShell)
                     Me.forms(i) = CType(frame.view, Form)
 
                     frame.performLayout(True)
@@ -225,7 +225,7 @@ Namespace talrora.sviewer
 
                 sComp.performLayout(True)
 
-                AddHandler CType(CType(sComp, SShell).view, VForm).WMClose, AddressOf Me.wForm_WMClose_FRWK
+                AddHandler CType(sComp.view, VForm).WMClose, AddressOf Me.wForm_WMClose_FRWK
             Else
                 ' Any other root component is put inside a new MDI child form titled with the file
                 ' name.
@@ -239,12 +239,12 @@ Namespace talrora.sviewer
 
                 ' A menu bar's form is never made an MDI child, since one made top-level again below
                 ' keeps the MDI window handlers.
-                If Not TypeOf CType(comp, XComponent).view Is MainMenu Then pform.MdiParent = Me.appForm
+                If Not TypeOf comp.view Is MainMenu Then pform.MdiParent = Me.appForm
                 AddHandler pform.FormClosing, AddressOf Me.parForm_Closing
 
-                If TypeOf CType(comp, XComponent).view Is Control Then
+                If TypeOf comp.view Is Control Then
                     comp.setPositionCore(New SPositionAttr())
-                    comp.position.initializeView(CType(CType(comp, XComponent).view, Control))
+                    comp.position.initializeView(CType(comp.view, Control))
 
                     If TypeOf comp Is SLayoutContainer Then
                         CType(comp, SLayoutContainer).performLayout(True)
@@ -278,15 +278,15 @@ Namespace talrora.sviewer
 
                     pform.ClientSize = New Size(rightPos, botPos)
 
-                    pform.Controls.Add(CType(CType(comp, XComponent).view, Control))
+                    pform.Controls.Add(CType(comp.view, Control))
 
-                ElseIf TypeOf CType(comp, XComponent).view Is MainMenu Then
+                ElseIf TypeOf comp.view Is MainMenu Then
                     ' An MDI child's menu merges into the parent's menu bar, so the form is made
                     ' top-level to show this menu itself.
                     pform.MdiParent = Nothing
-                    pform.Menu = CType(CType(comp, XComponent).view, MainMenu)
-                ElseIf TypeOf CType(comp, XComponent).view Is ContextMenu Then
-                    pform.ContextMenu = CType(CType(comp, XComponent).view, ContextMenu)
+                    pform.Menu = CType(comp.view, MainMenu)
+                ElseIf TypeOf comp.view Is ContextMenu Then
+                    pform.ContextMenu = CType(comp.view, ContextMenu)
                 End If
                 pform.Show()
             End If
