@@ -82,7 +82,7 @@ Public Class STemplate
                 theShell.performLayout()
                 theForm = CType(theShell.view, VForm)
                 ' Closing this shell's window closes the whole template.
-                AddHandler theForm.WMClose, AddressOf Me.wForm_WMClose_FRWK
+                AddHandler theForm.WMClose, AddressOf Me.wForm_WMClose
             Else
                 Dim c As Control
                 Dim pH, pW As Integer
@@ -158,7 +158,7 @@ Public Class STemplate
         RaiseEvent Closed(Me, EventArgs.Empty)
     End Sub
 
-    Private Sub wForm_WMClose_FRWK(ByVal sender As VForm)
+    Private Sub wForm_WMClose(ByVal sender As VForm)
         Dim s As SShell = sender.shell
 
         ' Only the window of this template's own root shell closes the template.

@@ -22,10 +22,10 @@ Public Class TemplateSubmenu
         Me.editSelector.Index = 1
         Me.editSelector.Text = SViewerResx.getString("template-menu-edit-selector")
 
-        Dim m2 As New MenuItem()
-        m2.Index = 2
+        Dim separator As New MenuItem()
+        separator.Index = 2
         ' A caption of "-" is drawn as a separator.
-        m2.Text = "-"
+        separator.Text = "-"
 
         Me.saveTemp.Index = 3
         Me.saveTemp.Text = SViewerResx.getString("template-menu-save")
@@ -33,7 +33,7 @@ Public Class TemplateSubmenu
         Me.closeTemp.Index = 4
         Me.closeTemp.Text = SViewerResx.getString("template-menu-close")
 
-        Me.items = New MenuItem() {Me.addSelector, Me.editSelector, m2, Me.saveTemp, Me.closeTemp}
+        Me.items = New MenuItem() {Me.addSelector, Me.editSelector, separator, Me.saveTemp, Me.closeTemp}
     End Sub
 
     Public ReadOnly Property menuItems() As MenuItem()

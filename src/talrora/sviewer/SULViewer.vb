@@ -225,7 +225,7 @@ Namespace talrora.sviewer
 
                 sComp.performLayout(True)
 
-                AddHandler CType(sComp.view, VForm).WMClose, AddressOf Me.wForm_WMClose_FRWK
+                AddHandler CType(sComp.view, VForm).WMClose, AddressOf Me.wForm_WMClose
             Else
                 ' Any other root component is put inside a new MDI child form titled with the file
                 ' name.
@@ -313,7 +313,7 @@ Namespace talrora.sviewer
             RaiseEvent Closed(Me, EventArgs.Empty)
         End Sub
 
-        Private Sub wForm_WMClose_FRWK(ByVal sender As VForm)
+        Private Sub wForm_WMClose(ByVal sender As VForm)
             Dim shell As SShell = sender.shell
 
             ' Only the template's own root shell closes the template.
@@ -389,16 +389,16 @@ Namespace talrora.sviewer
             editSelector.Index = 1
             editSelector.Text = SViewerResx.getString("template-menu-edit-selector")
 
-            Dim jj As MenuItem = New MenuItem()
-            jj.Index = 2
-            jj.Text = "-"
+            Dim separator As MenuItem = New MenuItem()
+            separator.Index = 2
+            separator.Text = "-"
 
             saveTemp.Index = 3
             saveTemp.Text = SViewerResx.getString("template-menu-save")
             closeTemp.Index = 4
             closeTemp.Text = SViewerResx.getString("template-menu-close")
 
-            Me.items = New MenuItem() {addSelector, editSelector, jj, saveTemp, closeTemp}
+            Me.items = New MenuItem() {addSelector, editSelector, separator, saveTemp, closeTemp}
         End Sub
 
         Public ReadOnly Property menuItems() As MenuItem()
