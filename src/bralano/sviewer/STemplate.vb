@@ -86,7 +86,6 @@ Public Class STemplate
             Else
                 Dim c As Control
                 Dim pH, pW As Integer
-                Dim sz As Size
 
                 ' Any other component is hosted in a new MDI child of the application form, titled
                 ' with the file name.
@@ -106,10 +105,8 @@ Public Class STemplate
 
                     ' The form only grows, never shrinks. For example, a 300x200 client area with
                     ' a control at Left 10, Width 400, Top 5, Height 100 becomes 410x200.
-                    sz = Me.templateForm.ClientSize
-                    pW = sz.Width
-                    sz = Me.templateForm.ClientSize
-                    pH = sz.Height
+                    pW = Me.templateForm.ClientSize.Width
+                    pH = Me.templateForm.ClientSize.Height
                     'resize parent form to encompass control
                     If pW < c.Left + c.Width Then
                         pW = c.Left + c.Width
